@@ -108,7 +108,7 @@ Module Bingo2Exe
             End If
             steplist.Add("Done")
             steplist.Add("Launching compiler process...")
-            Dim ProcInfo As Process = Process.Start(Application.StartupPath & "\MAKENSIS", "/v2 """ & Application.StartupPath & "\tmpscript" & tsi & ".nsi""")
+            Dim ProcInfo As Process = Process.Start(Application.StartupPath & "\MAKENSIS.EXE", "/v2 """ & Application.StartupPath & "\tmpscript" & tsi & ".nsi""")
             steplist.Add("Done")
             steplist.Add("Updating my UI...")
             workingdlg.L.Text = "Bingo2EXE is compiling the project " & relpath & " into an EXE." & vbCrLf & _
