@@ -86,12 +86,12 @@ Public Class ProgramTests
 
     <Theory>
     <InlineData("kit/runtime.image")>
-    <InlineData("")>
-    Public Sub StartupCheckStopsWithErrorAndWritesNothing(missingFile As String)
-        If missingFile = "" Then
+    <InlineData("read-only")>
+    Public Sub StartupCheckStopsWithErrorAndWritesNothing(broken As String)
+        If broken = "read-only" Then
             Run("chmod", "a-w", App)
         Else
-            File.Delete(Path.Combine(App, missingFile))
+            File.Delete(Path.Combine(App, broken))
         End If
         Start(Project("game.bingo"))
         WindowOf("^Error$")
