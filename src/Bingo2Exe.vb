@@ -58,6 +58,8 @@ Module Bingo2Exe
             Else
                 Projpath = Command
             End If
+            ' A path given in quotes, as a drag-and-drop launch gives it, is taken without them.
+            Projpath = Projpath.Trim().Trim(""""c)
             If Not System.IO.File.Exists(Projpath) Then
                 steplist.Add("Prompting user for path of project...")
                 Dim Busch As New OpenFileDialog()
@@ -124,6 +126,9 @@ Module Bingo2Exe
             While Not ProcInfo.HasExited
 
             End While
+            If ProcInfo.ExitCode <> 0 Then
+                Throw New Exception("The compiler returned error code " & ProcInfo.ExitCode & ".")
+            End If
             steplist.Add("Done")
             steplist.Add("Cleaning up...")
             ' The script is deleted only after the packager has exited, since the packager reads

@@ -157,6 +157,13 @@ Public Class ProgramTests
     End Sub
 
     <Fact>
+    Public Sub QuotedPathIsCompiled()
+        Start("""" & Project("quoted game.bingo") & """")
+        WindowOf("^Success! Check your desktop for quoted game.exe!$")
+        Assert.True(File.Exists(Path.Combine(Desktop, "quoted game.exe")))
+    End Sub
+
+    <Fact>
     Public Sub ExistingScriptIsKept()
         Dim script As String = Path.Combine(App, "tmpscript0.nsi")
         File.WriteAllText(script, "kept")
@@ -178,9 +185,16 @@ Public Class ProgramTests
         Assert.True(File.Exists(Path.Combine(Desktop, "typed.exe")))
     End Sub
 
-    <Fact>
-    Public Sub ErrorDialogCopiesLog()
-        File.WriteAllText(Path.Combine(App, "MAKENSIS.EXE"), "not a program")
+    ' A text file as MAKENSIS.EXE cannot be started; without a desktop folder the packager fails.
+    <Theory>
+    <InlineData("MAKENSIS.EXE", "Launching compiler process...")>
+    <InlineData("Desktop", "Waiting for compiler to return success...")>
+    Public Sub ErrorDialogCopiesLog(broken As String, failedStep As String)
+        If broken = "Desktop" Then
+            Directory.Delete(Desktop)
+        Else
+            File.WriteAllText(Path.Combine(App, "MAKENSIS.EXE"), "not a program")
+        End If
         Start(Project("game.bingo") & "/options101")
         Click("^Copy log to clipboard$")
         Dim log As String = ""
@@ -189,8 +203,7 @@ Public Class ProgramTests
             If log <> "" Then Exit For
             Threading.Thread.Sleep(200)
         Next
-        Assert.Contains("Launching compiler process...", log)
-        Assert.Matches("(?m)^!!! Error encountered: ", log)
+        Assert.Matches("(?m)^" & Text.RegularExpressions.Regex.Escape(failedStep) & "\r?\n!!! Error encountered: ", log)
         Assert.Contains("Command state 101", log)
         Click("^OK$")
         AssertEnded()
