@@ -62,14 +62,14 @@ Module Bingo2Exe
             Projpath = Projpath.Trim().Trim(""""c)
             If Not System.IO.File.Exists(Projpath) Then
                 steplist.Add("Prompting user for path of project...")
-                Dim Busch As New OpenFileDialog()
-                Busch.Title = "Please select a Bingo project to compile!"
-                Busch.Filter = "Bingo Project|*.bingo|Scratch Project|*.sb"
+                Dim ProjectDialog As New OpenFileDialog()
+                ProjectDialog.Title = "Please select a Bingo project to compile!"
+                ProjectDialog.Filter = "Bingo Project|*.bingo|Scratch Project|*.sb"
                 ' Cancelling ends the program quietly, with no error log.
-                If Busch.ShowDialog = Windows.Forms.DialogResult.Cancel Then
+                If ProjectDialog.ShowDialog = Windows.Forms.DialogResult.Cancel Then
                     Return
                 End If
-                Projpath = Busch.FileName
+                Projpath = ProjectDialog.FileName
             End If
             steplist.Add("Done")
             steplist.Add("Parsing options...")
