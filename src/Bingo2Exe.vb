@@ -110,7 +110,7 @@ Module Bingo2Exe
             End If
             steplist.Add("Done")
             steplist.Add("Launching compiler process...")
-            Dim ProcInfo As Process = Process.Start(Application.StartupPath & "\MAKENSIS.EXE", "/v2 """ & Application.StartupPath & "\tmpscript" & tsi & ".nsi""")
+            Dim CompilerProc As Process = Process.Start(Application.StartupPath & "\MAKENSIS.EXE", "/v2 """ & Application.StartupPath & "\tmpscript" & tsi & ".nsi""")
             steplist.Add("Done")
             steplist.Add("Updating my UI...")
             workingdlg.L.Text = "Bingo2EXE is compiling the project " & relpath & " into an EXE." & vbCrLf & _
@@ -123,11 +123,11 @@ Module Bingo2Exe
             steplist.Add("Waiting for compiler to return success...")
 
             ' The working dialog stays on screen until the packager exits.
-            While Not ProcInfo.HasExited
+            While Not CompilerProc.HasExited
 
             End While
-            If ProcInfo.ExitCode <> 0 Then
-                Throw New Exception("The compiler returned error code " & ProcInfo.ExitCode & ".")
+            If CompilerProc.ExitCode <> 0 Then
+                Throw New Exception("The compiler returned error code " & CompilerProc.ExitCode & ".")
             End If
             steplist.Add("Done")
             steplist.Add("Cleaning up...")
