@@ -5,11 +5,11 @@ Public Class workingdlg
     End Sub
 
     Private Sub openB_Click(sender As System.Object, e As System.EventArgs) Handles openB.Click
-        Dim shortcutPath As String
+        Dim exePath As String
         ' Assumes the EXE sits on the desktop, named after the project file: C:\work\game.proj
         ' gives game.exe.
-        shortcutPath = Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory) & "\" & System.IO.Path.GetFileNameWithoutExtension(Bingo2Exe.Projpath) & ".exe"
-        System.Diagnostics.Process.Start(shortcutPath)
+        exePath = Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory) & "\" & System.IO.Path.GetFileNameWithoutExtension(Bingo2Exe.Projpath) & ".exe"
+        System.Diagnostics.Process.Start(exePath)
 
         Me.Close()
     End Sub
