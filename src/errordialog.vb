@@ -17,7 +17,7 @@ Public Class errordialog
     End Sub
 
     Private Sub LinkLabel1_LinkClicked(sender As System.Object, e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel1.LinkClicked
-        ' The log's lines, one a line.
+        ' The log's lines, one per line.
         Clipboard.SetText(String.Join(vbCrLf, log.Items.Cast(Of String)()))
     End Sub
 
