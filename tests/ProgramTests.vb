@@ -66,8 +66,11 @@ Public Class ProgramTests
         Return window
     End Function
 
+    ' A window can show before it takes clicks, as on a cold start, so the click waits a moment.
     Private Shared Sub Click(name As String, Optional x As Integer = 5)
-        Run("xdotool", "mousemove", "--window", WindowOf(name), x.ToString(), "5", "click", "1")
+        Dim window As String = WindowOf(name)
+        Threading.Thread.Sleep(500)
+        Run("xdotool", "mousemove", "--window", window, x.ToString(), "5", "click", "1")
     End Sub
 
     Private Sub AssertEnded()
